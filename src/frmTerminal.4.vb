@@ -7,8 +7,6 @@ Partial Friend Class frmTerminal
 
     Dim f As Short
 
-    Public Shared Property DefInstance As frmTerminal
-
     ''' <summary>
     ''' Lists the device directory. Controls that could start another transfer are disabled first
     ''' and restored only when the directory result is 0.

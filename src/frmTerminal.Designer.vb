@@ -178,6 +178,15 @@ Partial Class frmTerminal
         Me.tbrToolbar.OcxState = CType(resources.GetObject("tbrToolbar.OcxState"), System.Windows.Forms.AxHost.State)
         Me.tbrToolbar.Size = New System.Drawing.Size(692, 24)
         Me.tbrToolbar.TabIndex = 1
+        Me.tbrToolbar.Buttons.Add("OpenLogFile", "Recv").Enabled = False
+        Me.tbrToolbar.Buttons.Add("DisplayFile", "Disp").Enabled = False
+        Me.tbrToolbar.Buttons.Add("TransmitTextFile", "Send").Enabled = False
+        Me.tbrToolbar.Buttons.Add("SaveFile", "Save").Enabled = False
+        Me.tbrToolbar.Buttons.Add("sepBar3", "")
+        Me.tbrToolbar.Buttons.Add("EmbossFile", "Emb").Enabled = False
+        Me.tbrToolbar.Buttons.Add("Directory", "Dir").Enabled = False
+        Me.tbrToolbar.Buttons.Add("sepBar4", "")
+        Me.tbrToolbar.Buttons.Add("UpgradeMBSoftware", "Upgr").Enabled = False
         '
         '_Frame1_0
         '
