@@ -1,5 +1,6 @@
 ' Stand-in for the Common Dialog ActiveX control (AxMSComDlg.AxCommonDialog): the file dialog,
-' handed on to the WinForms OpenFileDialog. ActiveX controls do not exist under Mono.
+' handed on to the WinForms OpenFileDialog. ActiveX controls do not exist under Mono. Paths come
+' back with backslashes, as the Windows dialog gives them (MONO_IOMAP=all lets them stand).
 Namespace AxMSComDlg
 
     Public Class AxCommonDialog
@@ -29,10 +30,10 @@ Namespace AxMSComDlg
                 dlg.Filter = Filter
                 dlg.FilterIndex = FilterIndex
                 dlg.FileName = FileName
-                dlg.InitialDirectory = InitDir
+                dlg.InitialDirectory = InitDir.Replace("\", "/")
                 dlg.CheckFileExists = (Flags And &H1000) <> 0
                 If dlg.ShowDialog() = DialogResult.OK Then
-                    FileName = dlg.FileName
+                    FileName = dlg.FileName.Replace("/", "\")
                 ElseIf CancelError Then
                     Err.Raise(32755, , "Cancel was selected.")
                 End If
