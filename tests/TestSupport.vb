@@ -11,6 +11,8 @@ Friend Module Ui
     Private ReadOnly Answers As New Queue(Of Func(Of Form, Boolean))
     ''' <summary>The captions of the message boxes answered so far.</summary>
     Public ReadOnly Captions As New List(Of String)
+    Private ReadOnly Waiting As New Dictionary(Of Form, Date)
+    Private Unanswered As String
 
     ''' <summary>Runs action on the UI thread and waits for it; its failure fails the test.</summary>
     Public Sub Run(ByVal action As Action)
@@ -38,6 +40,10 @@ Friend Module Ui
                                               failure = ex
                                           End Try
                                       End Sub))
+        If Unanswered IsNot Nothing Then
+            failure = New Exception("dialog not answered: " & Unanswered, failure)
+            Unanswered = Nothing
+        End If
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
         If Answers.Count > 0 Then
             Dim left As Integer = Answers.Count
@@ -56,21 +62,29 @@ Friend Module Ui
     End Sub
 
     ''' <summary>Pumps until the condition holds; fails after seconds.</summary>
-    Public Sub PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 15)
-        Dim until As Date = Date.Now.AddSeconds(seconds)
+    Public Sub PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal what As Func(Of String) = Nothing)
+        Dim until As Date = Date.Now.AddSeconds(15)
         Do Until condition()
-            If Date.Now > until Then Throw New TimeoutException("condition not met in " & seconds & " s")
+            If Date.Now > until Then Throw New TimeoutException(If(what Is Nothing, "condition", what()) & ": not met in 15 s")
             Application.DoEvents()
             Thread.Sleep(10)
         Loop
     End Sub
 
     Private Sub AnswerTick(ByVal sender As Object, ByVal e As EventArgs)
-        If Answers.Count = 0 Then Exit Sub
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
-            If f IsNot Host AndAlso f.Visible AndAlso Answers.Peek()(f) Then
+            If f Is Host OrElse Not f.Visible Then Continue For
+            If Answers.Count > 0 AndAlso Answers.Peek()(f) Then
                 Answers.Dequeue()
                 Exit Sub
+            End If
+            ' A dialog that no answer fits would hold the test for ever: it is cancelled, and the test fails.
+            If f.Modal Then
+                If Not Waiting.ContainsKey(f) Then Waiting(f) = Date.Now
+                If Date.Now - Waiting(f) > TimeSpan.FromSeconds(20) Then
+                    Unanswered = f.GetType().Name & " """ & f.Text & """"
+                    f.DialogResult = DialogResult.Cancel
+                End If
             End If
         Next
     End Sub
@@ -132,7 +146,10 @@ Friend Module Ui
             DeleteSetting(Assembly.GetExecutingAssembly().GetName().Name)
         Catch
         End Try
-        If frmTerminal.DefInstance.Visible Then frmTerminal.DefInstance.Dispose()
+        If frmTerminal.DefInstance.Visible Then
+            frmTerminal.DefInstance.Dispose()
+            frmTerminal.DefInstance = Nothing
+        End If
         frmTerminal.DefInstance.Show()
         Pump(200)
         Return frmTerminal.DefInstance
@@ -146,7 +163,7 @@ Public Class StandIn
     Private Shared NextPort As Integer = 7900 + (Process.GetCurrentProcess().Id Mod 500) * 20
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly P As Process
-    Private ReadOnly Lines As New List(Of String)
+    Private ReadOnly Printed As New StringBuilder()
 
     Public Sub New(ParamArray args() As String)
         NextPort += 10
@@ -158,27 +175,33 @@ Public Class StandIn
         info.RedirectStandardInput = True
         info.RedirectStandardOutput = True
         P = Process.Start(info)
-        AddHandler P.OutputDataReceived, Sub(s, e)
-                                             SyncLock Lines
-                                                 If e.Data IsNot Nothing Then Lines.Add(e.Data)
-                                             End SyncLock
-                                         End Sub
-        P.BeginOutputReadLine()
+        ' Read as it comes: what the MB brailles is printed without a line end.
+        Dim reader As New Thread(Sub()
+                                     Dim c As Integer = P.StandardOutput.Read()
+                                     Do While c >= 0
+                                         SyncLock Printed
+                                             Printed.Append(ChrW(c))
+                                         End SyncLock
+                                         c = P.StandardOutput.Read()
+                                     Loop
+                                 End Sub)
+        reader.IsBackground = True
+        reader.Start()
         WaitFor("MB stand-in")
     End Sub
 
     ''' <summary>Everything the stand-in printed so far.</summary>
     Public ReadOnly Property Console As String
         Get
-            SyncLock Lines
-                Return String.Join(vbLf, Lines)
+            SyncLock Printed
+                Return Printed.ToString()
             End SyncLock
         End Get
     End Property
 
     ''' <summary>Waits (pumping the UI thread's messages) until the console shows text.</summary>
     Public Sub WaitFor(ByVal text As String)
-        PumpUntil(Function() Console.Contains(text))
+        PumpUntil(Function() Console.Contains(text), Function() "stand-in printing '" & text & "'; it printed: " & Console)
     End Sub
 
     ''' <summary>A line typed on the stand-in's console.</summary>
