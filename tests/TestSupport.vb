@@ -8,11 +8,12 @@ Imports System.Threading
 
 Friend Module Ui
     Private Host As Form
-    Private ReadOnly Answers As New Queue(Of Func(Of Form, Boolean))
+    Private ReadOnly Answers As New List(Of Func(Of Form, Boolean))
     ''' <summary>The captions of the message boxes answered so far.</summary>
     Public ReadOnly Captions As New List(Of String)
     Private ReadOnly Waiting As New Dictionary(Of Form, Date)
     Private Unanswered As String
+    Private Current As frmTerminal
 
     ''' <summary>Runs action on the UI thread and waits for it; its failure fails the test.</summary>
     Public Sub Run(ByVal action As Action)
@@ -72,11 +73,16 @@ Friend Module Ui
     End Sub
 
     Private Sub AnswerTick(ByVal sender As Object, ByVal e As EventArgs)
+        ' A dialog is answered as a user would: not while the program is still reading the MB's reply.
+        If WaitCmd Or DoDir Then Exit Sub
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToList()
             If f Is Host OrElse Not f.Visible Then Continue For
-            If Answers.Count > 0 AndAlso Answers.Peek()(f) Then
-                Answers.Dequeue()
-                Exit Sub
+            If Answers.Count > 0 Then
+                ' Taken off first: an answer may pump messages, and this timer then ticks again.
+                Dim answer As Func(Of Form, Boolean) = Answers(0)
+                Answers.RemoveAt(0)
+                If answer(f) Then Exit Sub
+                Answers.Insert(0, answer)
             End If
             ' A dialog that no answer fits would hold the test for ever: it is cancelled, and the test fails.
             If f.Modal Then
@@ -89,10 +95,10 @@ Friend Module Ui
         Next
     End Sub
 
-    ''' <summary>Clicks a button of the next dialog of type T.</summary>
-    Public Sub Click(Of T As Form)(ByVal button As Func(Of T, Button))
-        Answers.Enqueue(Function(f)
-                            If Not TypeOf f Is T OrElse Not f.Modal Then Return False
+    ''' <summary>Clicks a button of the next dialog (or, not modal, window) of type T.</summary>
+    Public Sub Click(Of T As Form)(ByVal button As Func(Of T, Button), Optional ByVal modal As Boolean = True)
+        Answers.Add(Function(f)
+                            If Not TypeOf f Is T OrElse f.Modal <> modal Then Return False
                             button(DirectCast(f, T)).PerformClick()
                             Return True
                         End Function)
@@ -100,7 +106,7 @@ Friend Module Ui
 
     ''' <summary>Answers the next message box.</summary>
     Public Sub Reply(ByVal result As DialogResult)
-        Answers.Enqueue(Function(f)
+        Answers.Add(Function(f)
                             If Not f.GetType().Name.Contains("MessageBox") Then Return False
                             Captions.Add(f.Text)
                             f.DialogResult = result
@@ -110,7 +116,7 @@ Friend Module Ui
 
     ''' <summary>Types a file name into the next file dialog and opens it; Nothing cancels.</summary>
     Public Sub ChooseFile(ByVal path As String)
-        Answers.Enqueue(Function(f)
+        Answers.Add(Function(f)
                             If f.GetType().Name <> "DialogForm" Then Return False
                             Dim owner As Object = Field(f, "owner")
                             If path IsNot Nothing Then DirectCast(Field(owner, "fileNameComboBox"), ComboBox).Text = path
@@ -140,19 +146,19 @@ Friend Module Ui
         Return t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
     End Function
 
-    ''' <summary>A fresh main window, shown as the program shows it, with no saved settings.</summary>
-    Public Function NewTerminal() As frmTerminal
+    ''' <summary>A fresh main window, shown as the program shows it, with no saved settings unless kept.</summary>
+    Public Function NewTerminal(Optional ByVal keepSettings As Boolean = False) As frmTerminal
         Try
-            DeleteSetting(Assembly.GetExecutingAssembly().GetName().Name)
+            If Not keepSettings Then DeleteSetting(Assembly.GetExecutingAssembly().GetName().Name)
         Catch
         End Try
-        If frmTerminal.DefInstance.Visible Then
-            frmTerminal.DefInstance.Dispose()
-            frmTerminal.DefInstance = Nothing
-        End If
-        frmTerminal.DefInstance.Show()
+        ' A new default instance registers itself only while none is recorded.
+        If Current IsNot Nothing AndAlso Not Current.IsDisposed Then Current.Dispose()
+        frmTerminal.DefInstance = Nothing
+        Current = frmTerminal.DefInstance
+        Current.Show()
         Pump(200)
-        Return frmTerminal.DefInstance
+        Return Current
     End Function
 End Module
 
