@@ -34,13 +34,14 @@ Friend Module Ui
             ready.WaitOne()
         End If
         Dim failure As Exception = Nothing
-        Host.Invoke(New MethodInvoker(Sub()
-                                          Try
-                                              action()
-                                          Catch ex As Exception
-                                              failure = ex
-                                          End Try
-                                      End Sub))
+        Dim done As IAsyncResult = Host.BeginInvoke(New MethodInvoker(Sub()
+                                                                          Try
+                                                                              action()
+                                                                          Catch ex As Exception
+                                                                              failure = ex
+                                                                          End Try
+                                                                      End Sub))
+        If Not done.AsyncWaitHandle.WaitOne(TimeSpan.FromMinutes(3)) Then Throw New TimeoutException("the UI thread is still busy after 3 minutes")
         If Unanswered IsNot Nothing Then
             failure = New Exception("dialog not answered: " & Unanswered, failure)
             Unanswered = Nothing
