@@ -510,7 +510,7 @@ err_handler:
 					mnuMBMemory.Enabled = True
 					mnuMBDisconnect.Enabled = True
 				Else
-					mnuMimicDisconnect.Enabled = False
+					mnuMimicDisconnect.Enabled = True
 				End If
 				tbrToolbar.Buttons.Item("DisplayFile").Enabled = True
 				tbrToolbar.Buttons.Item("OpenLogFile").Enabled = True
