@@ -40,6 +40,7 @@ Partial Friend Class frmTerminal
         If mimicOn Then
             ret = MsgBox(LoadResString(offset + 149), MsgBoxStyle.OkOnly, LoadResString(offset + 77))
             MimicDisplay = True
+            txtTerm.ReadOnly = False
             mnuMimicDisconnect.Enabled = False
             Timer4.Interval = 30000
             Timer4.Enabled = True
