@@ -29,6 +29,7 @@ Module MBStandIn
     Dim Sender As Thread
     Dim AbortSend As Boolean
     Dim AtLineStart As Boolean = True
+    Dim AfterCr As Boolean
 
     Function Main(ByVal args() As String) As Integer
         Dim i As Integer = 0
@@ -201,10 +202,14 @@ Module MBStandIn
         If TextBuf.Count = 0 Then Return
         Dim data() As Byte = TextBuf.ToArray()
         TextBuf.Clear()
-        Dim shown As String = Enc.GetString(data).Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
+        Dim text As String = Enc.GetString(data)
+        ' A CR LF split across two flushes is one line end.
+        If AfterCr AndAlso text.StartsWith(vbLf) Then text = text.Substring(1)
+        AfterCr = text.EndsWith(vbCr)
+        Dim shown As String = text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
         SyncLock ConsoleLock
             Console.Write(shown)
-            AtLineStart = shown.EndsWith(vbLf)
+            If shown <> "" Then AtLineStart = shown.EndsWith(vbLf)
         End SyncLock
         If EchoOn Then Send(data)
         If EmbosserOn Then
