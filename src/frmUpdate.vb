@@ -22,18 +22,22 @@ Friend Class frmUpdate
 #End Region
 	
 	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
-		' The chosen edition goes to NVersion; the caller compares it with the current HVersion.
 		If optFlow3.Checked Then
-			NVersion = "L"
+			Accept("L")
 		ElseIf optFlow0.Checked Then
-			NVersion = "F"
+			Accept("F")
 		ElseIf optFlow1.Checked Then
-			NVersion = "P"
+			Accept("P")
 		Else
-			NVersion = "W"
+			Accept("W")
 		End If
 		NoChange = False
 		Me.Close()
+	End Sub
+	
+	''' <summary>The chosen edition goes to NVersion; the caller compares it with the current HVersion.</summary>
+	Protected Overridable Sub Accept(ByVal edition As String)
+		NVersion = edition
 	End Sub
 	
 	Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command2.Click

@@ -1,12 +1,13 @@
 Option Strict Off
 Option Explicit On
+''' <summary>The edition dialog of frmUpdate, where OK keeps or changes the current edition, HVersion.</summary>
 Friend Class lineSpace
-	Inherits System.Windows.Forms.Form
+	Inherits frmUpdate
 	
 #Region "Upgrade Support "
 	Private Shared m_vb6FormDefInstance As lineSpace
 	Private Shared m_InitializingDefInstance As Boolean
-	Public Shared Property DefInstance() As lineSpace
+	Public Shared Shadows Property DefInstance() As lineSpace
 		Get
 			If m_vb6FormDefInstance Is Nothing OrElse m_vb6FormDefInstance.IsDisposed Then
 				m_InitializingDefInstance = True
@@ -21,45 +22,12 @@ Friend Class lineSpace
 	End Property
 #End Region
 	
-	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
-		' Keeps or changes the current edition.
-		If optFlow3.Checked Then
-			HVersion = "L"
-		ElseIf optFlow0.Checked Then
-			HVersion = "F"
-		ElseIf optFlow1.Checked Then
-			HVersion = "P"
-		Else
-			HVersion = "W"
-		End If
-		NoChange = False
-		Me.Close()
+	Public Sub New()
+		MyBase.New()
+		If m_vb6FormDefInstance Is Nothing And m_InitializingDefInstance Then m_vb6FormDefInstance = Me
 	End Sub
 	
-	Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command2.Click
-		Me.Close()
-	End Sub
-	
-	Private Sub Control_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Command1.KeyPress, Command2.KeyPress, optFlow0.KeyPress, optFlow1.KeyPress, optFlow2.KeyPress, optFlow3.KeyPress
-		' 27 is Escape; it closes like Cancel, so NoChange stays True.
-		If Asc(eventArgs.KeyChar) = 27 Then Me.Close()
-	End Sub
-	
-	Private Sub lineSpace_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-		Me.Text = LoadResString(offset + 270)
-		GroupBox3.Text = LoadResString(offset + 271)
-		optFlow0.Text = LoadResString(offset + 273)
-		optFlow1.Text = LoadResString(offset + 274)
-		optFlow2.Text = LoadResString(offset + 275)
-		optFlow3.Text = LoadResString(offset + 272)
-		Command2.Text = LoadResString(offset + 26)
-		' Start from the current edition; anything unknown shows as Writer, as OK maps it.
-		Select Case HVersion
-			Case "F" : optFlow0.Checked = True
-			Case "P" : optFlow1.Checked = True
-			Case "L" : optFlow3.Checked = True
-			Case Else : optFlow2.Checked = True
-		End Select
-		NoChange = True
+	Protected Overrides Sub Accept(ByVal edition As String)
+		HVersion = edition
 	End Sub
 End Class
