@@ -319,7 +319,6 @@ begin_send:
                 End If
             Else
                 FileClose(hSend1)
-                flash_wait = 0
                 HexFailed = True
             End If
 160:
