@@ -521,7 +521,6 @@ begin_send:
                     ' The device must answer the 5-byte block by moving flash_wait to 2; anything
                     ' else ends the transfer.
                     If CancelSend Or flash_wait <> 2 Then GoTo AbortSend
-                    FileGet(hSend, temp_byte)
                     SFX = False
                     ' flash_wait = 10 marks SFX data in progress; the check at the bottom of the
                     ' loop ends the send as soon as the device changes it.
