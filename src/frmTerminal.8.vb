@@ -239,7 +239,7 @@ begin_send:
                 ' SFX files are sent as they are, so the vch command and hex conversion are
                 ' skipped.
                 GoTo 160
-            ElseIf user_only And ver_conflit() Then
+            ElseIf user_only AndAlso ver_conflit() Then
                 FileClose(hSend)
                 FileClose(hSend1)
                 Exit Sub
