@@ -11,6 +11,8 @@ Friend Module Ui
     Private ReadOnly Answers As New Queue(Of Func(Of Form, Boolean))
     ''' <summary>The captions of the message boxes answered so far.</summary>
     Public ReadOnly Captions As New List(Of String)
+    ''' <summary>The texts of the message boxes answered so far.</summary>
+    Public ReadOnly Messages As New List(Of String)
     Private ReadOnly Waiting As New Dictionary(Of Form, Date)
     Private Unanswered As String
 
@@ -103,6 +105,7 @@ Friend Module Ui
         Answers.Enqueue(Function(f)
                             If Not f.GetType().Name.Contains("MessageBox") Then Return False
                             Captions.Add(f.Text)
+                            Messages.Add(CStr(Field(f, "msgbox_text")))
                             f.DialogResult = result
                             Return True
                         End Function)
