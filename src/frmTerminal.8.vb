@@ -239,7 +239,7 @@ begin_send:
                 ' SFX files are sent as they are, so the vch command and hex conversion are
                 ' skipped.
                 GoTo 160
-            ElseIf user_only And ver_conflit() Then
+            ElseIf user_only AndAlso ver_conflit() Then
                 FileClose(hSend)
                 FileClose(hSend1)
                 Exit Sub
@@ -319,7 +319,6 @@ begin_send:
                 End If
             Else
                 FileClose(hSend1)
-                flash_wait = 0
                 HexFailed = True
             End If
 160:
@@ -522,7 +521,6 @@ begin_send:
                     ' The device must answer the 5-byte block by moving flash_wait to 2; anything
                     ' else ends the transfer.
                     If CancelSend Or flash_wait <> 2 Then GoTo AbortSend
-                    FileGet(hSend, temp_byte)
                     SFX = False
                     ' flash_wait = 10 marks SFX data in progress; the check at the bottom of the
                     ' loop ends the send as soon as the device changes it.
