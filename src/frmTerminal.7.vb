@@ -619,7 +619,7 @@ Partial Friend Class frmTerminal
 		flash_cmd = Str(startadd) + Str(bchksum) + Str(bcharcount)
 		Temp = Microsoft.VisualBasic.Compatibility.VB6.GetPath & "\dumphex.bin"
 		hSend = FreeFile
-		FileOpen(hSend, Temp, OpenMode.Binary, OpenAccess.Read)
+		FileOpen(hSend1, Temp, OpenMode.Binary, OpenAccess.Read)
 		HexToBin = True
 	End Function
 

@@ -467,7 +467,7 @@ begin_send:
                 End If
                 If SFX Then
                     ' The SFX file starts with a 9-byte block, sent on its own, then a 5-byte
-                    ' block, then one byte that is skipped; only then does chunked sending start.
+                    ' block; only after the MB's answer does chunked sending start.
                     Temp = Space(9)
                     FileGet(hSend, Temp)
 
