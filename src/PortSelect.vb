@@ -5,6 +5,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 Friend Class PortSelect
 	Inherits System.Windows.Forms.Form
 	Private oldLineIndex As Short
+	Private oldName, oldPort As String
 	Private Sub Combo1_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Combo1.SelectedIndexChanged
         Dim Index As Integer
         ' Reacts only to user changes. Item text is the port value, four spaces, then a label, so
@@ -160,7 +161,8 @@ Friend Class PortSelect
                     If (Microsoft.VisualBasic.Right(Combo1.Text, 17) = "Mountbatten (USB)") Then
                         frmTerminal.DefInstance.AxMSCom.AccessibleName = "usb"
                     Else
-                        frmTerminal.DefInstance.AxMSCom.AccessibleName = Microsoft.VisualBasic.Left(Combo1.Text, 4)
+                        nulLoc = InStr(Combo1.Text, " ")
+                        frmTerminal.DefInstance.AxMSCom.AccessibleName = Microsoft.VisualBasic.Left(Combo1.Text, nulLoc - 1)
                         If MBNewVersion Then
                             MBPort = "s1"
                         Else
@@ -184,18 +186,22 @@ Friend Class PortSelect
         Frame1.Text = LoadResString(offset + 181)
         Label1.Text = LoadResString(offset + 182)
 
-        ' Records the port shown when the dialog opens, for restoring on cancel.
-        Index = CInt(Mid(Combo1.Text, 4, 3))
+        ' Records the port shown when the dialog opens, for restoring on cancel; with no port
+        ' listed the current one stays.
+        If Combo1.Items.Count = 0 Then Index = frmTerminal.DefInstance.AxMSCom.CommPort Else Index = CInt(Mid(Combo1.Text, 4, 3))
         oldLineIndex = CShort(Index)
+        oldName = frmTerminal.DefInstance.AxMSCom.AccessibleName
+        oldPort = MBPort
         frmTerminal.DefInstance.AxMSCom.CommPort = CShort(Index)
         DirRet = 0
 	End Sub
 	
 	Private Sub PortSelect_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
         ' Cancel, Esc or closing the window leaves DirRet at 0, so the port from load is put back.
-        ' Only CommPort is restored, not AccessibleName or MBPort.
         If DirRet = 0 Then
             frmTerminal.DefInstance.AxMSCom.CommPort = oldLineIndex
+            frmTerminal.DefInstance.AxMSCom.AccessibleName = oldName
+            MBPort = oldPort
         End If
         Me.Close()
 	End Sub

@@ -45,6 +45,51 @@ Public Class RulesTests
         End Using
     End Sub
 
+    ''' <summary>The serial drivers' ports as the registry lists them (name, port); stand-ins write their own.</summary>
+    Private Shared Sub ListPorts(ParamArray pairs() As String)
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Hardware\Devicemap\Serialcomm")
+            For Each name As String In key.GetValueNames()
+                key.DeleteValue(name)
+            Next
+            For i As Integer = 0 To pairs.Length - 1 Step 2
+                key.SetValue(pairs(i), pairs(i + 1))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PortDialogTakesTheListedPortsAndPutsTheOldOneBackOnCancel()
+        ListPorts()
+        Ui.Run(Sub()
+                   Dim f As frmTerminal = NewTerminal()
+                   ' No port at all: the dialog opens empty, and connecting finds no MB.
+                   Click(Of PortSelect)(Function(d) d.Command1)
+                   Click(Of frmCheck)(Function(d) d.Command1)
+                   Reply(DialogResult.OK)
+                   f.mnuMBConnect_Click(f.mnuMBConnect, EventArgs.Empty)
+                   Assert.Equal(LoadResString(127), Captions.Last())
+
+                   ' The current port is not listed: the first one is taken, two digits and all.
+                   ListPorts("\Device\Serial0", "COM12")
+                   f.AxMSCom.CommPort = 1
+                   Click(Of PortSelect)(Function(d) d.Command1)
+                   Click(Of frmCheck)(Function(d) d.Command2)
+                   f.mnuMBConnect_Click(f.mnuMBConnect, EventArgs.Empty)
+                   Assert.Equal(12, f.AxMSCom.CommPort)
+                   Assert.Equal("COM12", f.AxMSCom.AccessibleName)
+
+                   ' The USB port chosen, then Cancel: the port and its name are the old ones.
+                   ListPorts("\Device\Serial0", "COM12", "\Device\Silabser0", "COM3")
+                   Click(Of PortSelect)(Function(d)
+                                            d.Combo1.SelectedIndex = d.Combo1.FindString("COM3")
+                                            Return d.Command2
+                                        End Function)
+                   f.mnuMBConnect_Click(f.mnuMBConnect, EventArgs.Empty)
+                   Assert.Equal(12, f.AxMSCom.CommPort)
+                   Assert.Equal("COM12", f.AxMSCom.AccessibleName)
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub TheStatusBarNamesTheModelAndVersion()
         For Each model As String In {"0", "3"}
