@@ -322,6 +322,13 @@ Partial Friend Class frmTerminal
 			End If
 		End If
 		txtTerm.SaveFile(Temp, System.Windows.Forms.RichTextBoxStreamType.PlainText)
+		' A failed save answers as a cancelled dialog does, so the text is neither marked saved
+		' nor cleared.
+		If Err.Number Then
+			MsgBox(ErrorToString(), MsgBoxStyle.Exclamation)
+			ret = 2
+			Exit Sub
+		End If
 
 		eCount = Len(Temp)
 100:	If eCount > 0 Then
@@ -551,7 +558,7 @@ Partial Friend Class frmTerminal
 									' For banks above 15 only the low digit is kept. The first
 									' such bank divided by 16 is stored in bcharcount for
 									' flash_cmd.
-									If bcharcount = 0 Then bcharcount = CInt(idx / 16)
+									If bcharcount = 0 Then bcharcount = idx \ 16
 									idx = idx Mod 16
 								End If
 								' Seek positions are 1-based. Bank 2 with address 0x0100 writes at

@@ -37,6 +37,17 @@ Public Class ScreenTests
                    f.mnuSaveScreen_Click(f.mnuSaveScreen, EventArgs.Empty)
                    Assert.Equal(LoadResString(175), Captions.Last())
                    Assert.Equal("second", File.ReadAllText(target).TrimEnd())
+
+                   ' Saved before Clear Screen to a folder nothing can be written to: the error is
+                   ' shown and the text stays.
+                   f.txtTerm.Text = ""
+                   f.txtTerm.Text = "third"
+                   Reply(DialogResult.Yes)
+                   ChooseFile("/proc/screen.txt")
+                   Reply(DialogResult.OK)
+                   f.mnuClearScreen_Click(f.mnuClearScreen, EventArgs.Empty)
+                   Assert.Equal("third", f.txtTerm.Text)
+                   Assert.Contains("screen.txt", Messages.Last())
                End Sub)
     End Sub
 

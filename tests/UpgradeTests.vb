@@ -64,6 +64,27 @@ Public Class UpgradeTests
     End Sub
 
     <Fact>
+    Public Sub BankAboveFifteenGoesIntoTheFlashCommandByItsHighDigit()
+        Using mb As New StandIn("--code", "!")
+            Ui.Run(Sub()
+                       Dim f As frmTerminal = NewTerminal()
+                       ConnectTests.Connect(f)
+                       Click(Of PagingSet)(Function(d) d.Command1)
+                       ' Bank 0x18: group 1 in the command, the data at 8 * 64 KiB in the image.
+                       Dim file As String = Path.Combine(mb.Folder, "M0801A1.HEX")
+                       IO.File.WriteAllText(file, Record(0, 4, 0, &H18) & Record(0, 0, High) & Record(0, 1))
+                       ChooseFile(file)
+                       Reply(DialogResult.OK)
+                       Dim length As Integer = 8 * 65536 + High.Length
+                       Dim sum As Integer = (8 * 65536 * 255 + High.Sum(Function(b) CInt(b))) Mod 256
+                       Assert.Contains("cmd: flash " & length & " " & sum & " 1", Upgrade(f, mb))
+                       Assert.Equal(LoadResString(301), Messages.Last())
+                       f.mnuMBDisconnect_Click(f.mnuMBDisconnect, EventArgs.Empty)
+                   End Sub)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BootFirmwareSendsEditionSerialAndLanguageThenFlashes()
         Using mb As New StandIn("--code", "+")
             Ui.Run(Sub()
