@@ -82,7 +82,7 @@ Friend Class PagingSet
 		If KeyAscii = 0 Then eventArgs.Handled = True
 	End Sub
 	
-	Private Sub Text3_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs)
+	Private Sub Text3_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text3.KeyPress
 		Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 		If KeyAscii = 27 Then Me.Close()
 		If KeyAscii = 0 Then eventArgs.Handled = True

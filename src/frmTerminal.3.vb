@@ -115,6 +115,8 @@ Partial Friend Class frmTerminal
         sbrStatus.Panels.Item(0).ToolTipText = LoadResString(offset + 28)
 
         'UPGRADE_WARNING: Preferences property AxMSCom.Settings has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
+        ' An error skipped earlier in Load is cleared, so the checks below see only their own.
+        Err.Clear()
         s = GetSetting(Assembly.GetExecutingAssembly.GetName().Name, "Properties", "Settings", "")
         If s <> "" Then
             AxMSCom.Settings = CStr(s)
@@ -470,7 +472,7 @@ ExitProc:
             Dim b As Boolean
             ' if acknoloedgement is selected the sender need to know if we cancel send
             If ReceiveNoEcho Then
-                s = StartCmd & "a"
+                s = StartCmd & "a" & EndCmd
                 n = 0
                 b = False
                 SendCommand3(s, n, b)

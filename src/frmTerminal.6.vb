@@ -22,9 +22,7 @@ Partial Friend Class frmTerminal
 		Else
 			Me.Text = LoadResString(offset + 140)
 			Settings.Text = AxMSCom.Settings
-			' Chr(48) is "0", so the port number becomes its digit character: port 3 gives Chr(51)
-			' = "3". This yields a single digit only for ports 0 to 9.
-			Settings.Text = Settings.Text & " - " & "Com" & Chr(AxMSCom.CommPort + 48)
+			Settings.Text = Settings.Text & " - " & "Com" & CStr(AxMSCom.CommPort)
 			Settings.ToolTipText = LoadResString(offset + 102)
 			Text1.Enabled = True
 			Text1.Text = LoadResString(offset + 134)
@@ -202,12 +200,12 @@ Partial Friend Class frmTerminal
 		' only the language suffix below is added.
 		If Len(VerStr) > 0 Then
 			If MBNewVersion Then
-				' Only the single character before the first "." is compared, as text. "8.05"
-				' gives V803 and V805; "8.03" gives V803 only; "9.00" gives both; "10.1" gives
-				' neither, because "0" is compared.
+				' The character before the first "." is compared, as text, and a digit before it
+				' makes a two-digit major number. "8.05" gives V803 and V805; "8.03" gives V803
+				' only; "9.00" and "10.1" give both.
 				w = InStr(1, VerStr, ".")
 				If w > 1 Then
-					If VB.Mid(VerStr, w - 1, 1) > "8" Then
+					If VB.Mid(VerStr, w - 1, 1) > "8" Or (w > 2 AndAlso IsNumeric(VB.Mid(VerStr, w - 2, 1))) Then
 						' V803 and V805 are only ever set True here, never cleared, so a value
 						' from an earlier call persists.
 						V803 = True

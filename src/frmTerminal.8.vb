@@ -186,6 +186,7 @@ begin_send:
         FileOpen(hSend, Temp, OpenMode.Binary, OpenAccess.Read)
         If Err.Number Then
             MsgBox(ErrorToString(), MsgBoxStyle.Exclamation)
+            If BootVersion And TestVer = 0 Then FileClose(hSend1)
             GoTo AbortSend
         End If
         ' The directory dialog may switch emulation off (DirRet = 2); the connected display is

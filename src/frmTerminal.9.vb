@@ -26,8 +26,7 @@ Partial Friend Class frmTerminal
 	'******************************************************************************************
 	
 	Private Sub ShowData(ByRef Data As String)
-		' Static locals keep their values between calls; tt and s1 still hold the previous call's
-		' values on the paths that jump past their assignments.
+		' Static locals keep their values between calls.
 		Static i, cc As Short
 		Static achar, s1 As String
 		Static tt As Long
@@ -60,9 +59,12 @@ Partial Friend Class frmTerminal
 				End If
 			Else
 				' While a command reply, a file send or a file receive is in progress the text is
-				' not displayed; replies are collected in TmpStr at L10.
+				' not displayed; replies are collected in TmpStr at L10, and the log gets the data.
+				s1 = Data
 				GoTo L10
 			End If
+		Else
+			tt = Len(txtTerm.Text)
 		End If
 		
 		Do While True
@@ -232,7 +234,8 @@ L10:
                 cc = 2
                 ' cc starts at 2, which equals vbCancel, so a pass with no error ends the loop
                 ' after one write; only Retry repeats the write, and Cancel closes the log before
-                ' leaving.
+                ' leaving. A failed write is caught here, not by err_handler.
+                On Error Resume Next
                 Do
                     Err.Clear()
                     back_screen_string(s1)
@@ -244,6 +247,7 @@ L10:
                         End If
                     End If
                 Loop Until cc = vbCancel
+                On Error GoTo err_handler
 			End If
 		End If
 		If Not MemFlash Then
@@ -380,9 +384,9 @@ err_handler:
 									If Asc(sf_cc) = 0 Then
 										sf_cc = "?"
 									Else
-										' ^, +, % and ~ have special meanings to SendKeys;
-										' wrapping them in braces makes SendKeys type them as
-										' literal characters.
+										' ^, +, %, ~, braces, parentheses and brackets have
+										' special meanings to SendKeys; wrapping them in braces
+										' makes SendKeys type them as literal characters.
 										Select Case sf_cc
 											Case "^"
 												sf_cc = "{^}"
@@ -395,6 +399,9 @@ err_handler:
 												Exit Select
 											Case "~"
 												sf_cc = "{~}"
+												Exit Select
+											Case "{", "}", "(", ")", "[", "]"
+												sf_cc = "{" & sf_cc & "}"
 												Exit Select
 										End Select
 									End If
@@ -843,7 +850,7 @@ err_handler:
 	Private Sub Picture1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Picture1.Paint
         Dim Shadow As String = "MB_Comm"
         Dim sb4 As New SolidBrush(Color.Black)
-
+        sb4.Dispose()
 
 	End Sub
 	
