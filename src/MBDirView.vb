@@ -99,7 +99,7 @@ Friend Class MBDirView
 	Private Sub MBDirView_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 		' Cancel, Esc or closing the window.
 		If Not Accepted Then DirRet = 0
-		' ShowData shows and logs nothing while these are set.
+		' ShowData shows nothing while these are set.
 		ReceiveFile = False
 		SendFile = False
 	End Sub
