@@ -295,10 +295,8 @@ Partial Friend Class frmTerminal
 		
 		
 		If (mnuClearScreen.Enabled) And (Not BootVersion) And (Not ScreenSaved) Then
-			' OKCancel (1) plus AbortRetryIgnore (2) sums to 3, the YesNoCancel button set, with
-			' Question (32) added. That is why Yes and Cancel are the results tested, and No
-			' disconnects without saving.
-			x = MsgBox(LoadResString(offset + 178), MsgBoxStyle.Question + MsgBoxStyle.OKCancel + MsgBoxStyle.AbortRetryIgnore, LoadResString(offset + 137))
+			' No disconnects without saving.
+			x = MsgBox(LoadResString(offset + 178), MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, LoadResString(offset + 137))
 			If x = MsgBoxResult.Cancel Then Exit Sub
 			If x = MsgBoxResult.Yes Then
 				mnuSaveScreen_Click(mnuSaveScreen, New System.EventArgs())

@@ -116,9 +116,7 @@ Partial Friend Class frmTerminal
 		' Ask to save only when the screen has content to clear, the machine is not in boot mode,
 		' and nothing has been saved since connecting.
 		If mnuClearScreen.Enabled = True And Not BootVersion And Not ScreenSaved Then
-			' The style flags add up: OKCancel (1) + AbortRetryIgnore (2) = 3, the YesNoCancel
-			' value, plus Question (32). So the only answers are Yes, No or Cancel.
-			ret = VB.MsgBox(LoadResString(offset + 178), MsgBoxStyle.OKCancel + MsgBoxStyle.Question + MsgBoxStyle.AbortRetryIgnore, LoadResString(offset + 179))
+			ret = VB.MsgBox(LoadResString(offset + 178), MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, LoadResString(offset + 179))
 			If ret = MsgBoxResult.Cancel Then Exit Sub
 			If ret = MsgBoxResult.Yes Then
 				Call mnuSaveScreen_Click(mnuSaveScreen, New System.EventArgs())
