@@ -5,8 +5,6 @@ Imports Microsoft.VisualBasic.Compatibility.VB6.Support
 Partial Friend Class frmTerminal
     Inherits System.Windows.Forms.Form
 
-    Dim f As Short
-
     ''' <summary>
     ''' Lists the device directory. Controls that could start another transfer are disabled first
     ''' and restored only when the directory result is 0.

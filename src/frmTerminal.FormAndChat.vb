@@ -70,11 +70,8 @@ Partial Friend Class frmTerminal
         mnuReceiveFile.Text = LoadResString(offset + 1)
 
 
-        Dim temp_str As String
-        temp_str = LoadResString(offset + 2)
-
         Call Module1.init_mb()
-        mnuDisplayFile.Text = temp_str
+        mnuDisplayFile.Text = LoadResString(offset + 2)
         mnuSendText.Text = LoadResString(offset + 3)
         mnuEmbossFile.Text = LoadResString(offset + 4)
         mnuChatMode.Text = LoadResString(offset + 5)

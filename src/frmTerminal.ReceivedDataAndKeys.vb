@@ -231,8 +231,8 @@ L10:
 			TmpStr = TmpStr & Data
 		Else
 			If hLogFile <> 0 Then
-                cc = 2
-                ' cc starts at 2, which equals vbCancel, so a pass with no error ends the loop
+                cc = vbCancel
+                ' cc starts at vbCancel, so a pass with no error ends the loop
                 ' after one write; only Retry repeats the write, and Cancel closes the log before
                 ' leaving. A failed write is caught here, not by err_handler.
                 On Error Resume Next
@@ -268,12 +268,10 @@ err_handler:
 		' nothing shown.
 		If (Err.Number = 28) Then
 			If (DisplayFile > 1 Or MimicDisplay) Then
-				Dim ccode As String
 				' MBTest makes ShowData discard data while the StartCmd "a" command goes out; the
 				' loop pumps messages until Timer4's tick disables it about 2 seconds later.
 				MBTest = True
-				ccode = StartCmd & "a"
-				SendCommand3(ccode, 0, False)
+				SendCommand3(StartCmd & "a", 0, False)
 				Timer4.Enabled = False
 				Timer4.Interval = 2000
 				Timer4.Enabled = True
@@ -664,10 +662,6 @@ err_handler:
 '* Modified:   04/29/96                                                                             *
 '* Inputs:  HOME.FRM  04/19/95                                                                      *
 '****************************************************************************************************
-		Select Case e.KeyCode
-			Case System.Windows.Forms.Keys.Back
-		End Select
-		
 		' When connected, Backspace is not applied to the local text; in real chat Enter is not
 		' applied either.
 		If e.KeyValue = System.Windows.Forms.Keys.Back And (Connected > 0 Or mimicOn) Then
@@ -774,9 +768,7 @@ err_handler:
 							' Language 26 sends these codes wrapped in command delimiters instead
 							' of as a bare byte.
 							If ValidLanguage = 26 Then
-								Dim ccode As String
-								ccode = StartCmd & Chr(241) & EndCmd
-								SendCommand3(ccode, 0, False)
+								SendCommand3(StartCmd & Chr(241) & EndCmd, 0, False)
 							ElseIf ValidLanguage = 17 Then
 								polSpecial = True
 								Call SendChar(Chr(241))
@@ -785,9 +777,7 @@ err_handler:
 							End If
 						Else
 							If ValidLanguage = 26 Then
-								Dim ccode As String
-								ccode = StartCmd & Chr(242) & EndCmd
-								SendCommand3(ccode, 0, False)
+								SendCommand3(StartCmd & Chr(242) & EndCmd, 0, False)
 							Else
 								Call SendChar(Chr(242))
 							End If

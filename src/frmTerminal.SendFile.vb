@@ -13,8 +13,8 @@ Partial Friend Class frmTerminal
         Dim HModel As New frmModel
         Dim BufSize As Short
 
-        Dim k, TryCount As Integer
-        Dim dummy As Integer
+        Dim k As Integer
+        Dim slashPos As Integer
 
         Dim loopsend As Integer
         Dim FontD As String
@@ -157,21 +157,21 @@ begin_send:
             End If
 
             SendFileName = Temp
-            dummy = Len(SendFileName)
-            SentByte = dummy
+            slashPos = Len(SendFileName)
+            SentByte = slashPos
             ' Scan back to the last "\" to split the path, for example "C:\DOCS\A.TXT" (13 chars,
             ' "\" at 8) gives SendFileName "A.TXT" (13 - 8 = 5 chars) and FileDir "C:\DOCS".
-            Do While dummy > 0
-                FontD = Mid(SendFileName, dummy, 1)
+            Do While slashPos > 0
+                FontD = Mid(SendFileName, slashPos, 1)
                 If FontD = "\" Then
-                    SentByte = SentByte - dummy
+                    SentByte = SentByte - slashPos
                     Exit Do
                 End If
-                dummy = dummy - 1
+                slashPos = slashPos - 1
 
             Loop
             SendFileName = VB.Right(SendFileName, SentByte)
-            FileDir = VB.Left(Temp, dummy - 1)
+            FileDir = VB.Left(Temp, slashPos - 1)
 
             If ret Then
                 Exit Do
@@ -491,8 +491,6 @@ begin_send:
                     ' This wait relies on Timer3 turning itself off after its 250 ms interval.
                     Do While Timer3.Enabled
                         System.Windows.Forms.Application.DoEvents()
-                        dummy = dummy + 1
-                        dummy = dummy - 1
                     Loop
                     Do 
                         ContinueSend = True
@@ -624,7 +622,6 @@ begin_send:
                         Else
                             ContinueSend = ContinueSend And (AxMSCom.OutBufferCount = 0) And (AxMSCom.CTSHolding)
                         End If
-                        TryCount = dummy
                     End If
                 Loop Until (ContinueSend) Or CancelSend
                 If CancelSend Then
@@ -643,8 +640,6 @@ begin_send:
             Timer3.Enabled = True
             Do While Timer3.Enabled
                 System.Windows.Forms.Application.DoEvents()
-                dummy = dummy + 1
-                dummy = dummy - 1
             Loop
 
         Else
@@ -739,8 +734,6 @@ AbortSend:
             Timer3.Enabled = True
             Do While Timer3.Enabled
                 System.Windows.Forms.Application.DoEvents()
-                dummy = dummy + 1
-                dummy = dummy - 1
             Loop
 
             Call SendCommand2(StartCmd & "end" & EndCmd, 0, False)
