@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 Imports Microsoft.VisualBasic.Compatibility.VB6
 Friend Class PortSelect
 	Inherits System.Windows.Forms.Form
-	Private oldLineIndex As Short
+	Private oldCommPort As Short
 	Private oldName, oldPort As String
 	Private Sub Combo1_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Combo1.SelectedIndexChanged
         Dim Index As Integer
@@ -92,10 +92,10 @@ Friend Class PortSelect
             Dim value_names() As String = view_key.GetValueNames()
 
             'process resulting array
-            Dim Ubound As Integer = value_names.Length
-            If Ubound > 0 Then
+            Dim ValueCount As Integer = value_names.Length
+            If ValueCount > 0 Then
                 'for each pair detected, show outputs
-                Do While i < Ubound
+                Do While i < ValueCount
                     If Microsoft.VisualBasic.Left(value_names(i), 1) = "\" Then
                         PortName = Mid(value_names(i), 2)
                     Else
@@ -189,7 +189,7 @@ Friend Class PortSelect
         ' Records the port shown when the dialog opens, for restoring on cancel; with no port
         ' listed the current one stays.
         If Combo1.Items.Count = 0 Then Index = frmTerminal.DefInstance.AxMSCom.CommPort Else Index = CInt(Mid(Combo1.Text, 4, 3))
-        oldLineIndex = CShort(Index)
+        oldCommPort = CShort(Index)
         oldName = frmTerminal.DefInstance.AxMSCom.AccessibleName
         oldPort = MBPort
         frmTerminal.DefInstance.AxMSCom.CommPort = CShort(Index)
@@ -199,7 +199,7 @@ Friend Class PortSelect
 	Private Sub PortSelect_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
         ' Cancel, Esc or closing the window leaves DirRet at 0, so the port from load is put back.
         If DirRet = 0 Then
-            frmTerminal.DefInstance.AxMSCom.CommPort = oldLineIndex
+            frmTerminal.DefInstance.AxMSCom.CommPort = oldCommPort
             frmTerminal.DefInstance.AxMSCom.AccessibleName = oldName
             MBPort = oldPort
         End If

@@ -11,7 +11,7 @@ Partial Friend Class frmTerminal
 
     Private Sub frmTerminal_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim j As FontFamily
-        Dim s, AllFonts As String
+        Dim s, HandshakeSetting As String
         Dim ret As Integer
         Dim rc As RECT
 
@@ -125,10 +125,10 @@ Partial Friend Class frmTerminal
         End If
 
         'UPGRADE_WARNING: Preferences property AxMSCom.Handshaking has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
-        AllFonts = GetSetting(Assembly.GetExecutingAssembly.GetName().Name, "Properties", "Handshaking", "")
-        If AllFonts <> "" Then
+        HandshakeSetting = GetSetting(Assembly.GetExecutingAssembly.GetName().Name, "Properties", "Handshaking", "")
+        If HandshakeSetting <> "" Then
             ' CShort fails on a non-numeric saved value, and the Err check below catches it.
-            AxMSCom.Handshaking = CType(CShort(AllFonts), MSCommLib.HandshakeConstants)
+            AxMSCom.Handshaking = CType(CShort(HandshakeSetting), MSCommLib.HandshakeConstants)
             If Err.Number Then
                 MsgBox(ErrorToString(), MsgBoxStyle.Exclamation)
                 Exit Sub

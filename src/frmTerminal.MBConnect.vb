@@ -156,7 +156,7 @@ Partial Friend Class frmTerminal
 					tbrToolbar.Buttons.ControlDefault("EmbossFile").Visible = True
 					tbrToolbar.Buttons.ControlDefault("EmbossFile").Enabled = True
 					tbrToolbar.Buttons.ControlDefault("SaveFile").Visible = True
-					SettingsText = comRout()
+					SettingsText = modelStatusText()
 					
 					Cmd2 = StartCmd & MBPort & " off" & EndCmd
 					SendCommand3(Cmd2, 0, False)

@@ -189,7 +189,7 @@ Partial Friend Class frmTerminal
 		sbrStatus.Visible = False
 	End Sub
 	
-	Private Function comRout() As String
+	Private Function modelStatusText() As String
 		Dim i, w As Short
 		Dim str1 As String
 		
@@ -322,7 +322,7 @@ Partial Friend Class frmTerminal
 				str1 = str1 & LoadResString(offset + 225)
 		End Select
 		
-		comRout = str1
+		modelStatusText = str1
 	End Function
 	
 	'UPGRADE_WARNING: Event mnuReceiveFile.Popup may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'

@@ -8,8 +8,8 @@ Partial Friend Class frmTerminal
 		Dim Answer As Short
 		Dim DigChar As String
 		Dim eCount As Integer
-		Dim FileFilter As Short
-		Dim LF As Short
+		Dim TitleID As Short
+		Dim NameLen As Short
 		On Error Resume Next
 
 		Call mnuCloseLog_Click(False)
@@ -50,20 +50,20 @@ Partial Friend Class frmTerminal
 				OpenLog.DialogTitle = LoadResString(offset + 142)
 				OpenLog.Filter = LoadResString(offset + 143) & "(*.Bin)|*.Bin"
 				OpenLog.FileName = ".bin"
-				FileFilter = 142
+				TitleID = 142
 			ElseIf mimicOn Then
 				OpenLog.DialogTitle = LoadResString(offset + 177)
-				FileFilter = 177
+				TitleID = 177
 				OpenLog.Filter = "Text File(*.TXT)|*.txt"
 				OpenLog.FilterIndex = 1
 				OpenLog.FileName = LCase(ReceiveFileName)
-				LF = Len(ReceiveFileName)
+				NameLen = Len(ReceiveFileName)
 				' Names under five characters, or without a dot fourth from the end, get ".txt":
 				' "DATA" becomes "data.txt". Known braille extensions keep the name and only
 				' change the filter.
-				If LF < 5 Then
+				If NameLen < 5 Then
 					OpenLog.FileName = LCase(ReceiveFileName & ".txt")
-				ElseIf Mid(ReceiveFileName, LF - 3, 1) <> "." Then
+				ElseIf Mid(ReceiveFileName, NameLen - 3, 1) <> "." Then
 					OpenLog.FileName = LCase(ReceiveFileName & ".txt")
 				ElseIf UCase(Strings.Right(ReceiveFileName, 4)) = ".BRL" Then
 					OpenLog.Filter = "Braille File(*.BRL)|*.brl"
@@ -78,14 +78,14 @@ Partial Friend Class frmTerminal
 				End If
 			Else
 				OpenLog.DialogTitle = LoadResString(offset + 141)
-				FileFilter = 141
+				TitleID = 141
 				OpenLog.Filter = "Text File(*.TXT)|*.txt"
 				OpenLog.FilterIndex = 1
 				OpenLog.FileName = LCase(ReceiveFileName)
-				LF = Len(ReceiveFileName)
-				If LF < 5 Then
+				NameLen = Len(ReceiveFileName)
+				If NameLen < 5 Then
 					OpenLog.FileName = LCase(ReceiveFileName & ".txt")
-				ElseIf Mid(ReceiveFileName, LF - 3, 1) <> "." Then
+				ElseIf Mid(ReceiveFileName, NameLen - 3, 1) <> "." Then
 					OpenLog.FileName = LCase(ReceiveFileName & ".txt")
 				ElseIf UCase(Strings.Right(ReceiveFileName, 4)) = ".BRL" Then
 					OpenLog.Filter = "Braille File(*.BRL)|*.brl"
@@ -113,7 +113,7 @@ Partial Friend Class frmTerminal
 				GoTo 1004
 			End If
 			If ret Then
-				Answer = MsgBox(LoadResString(offset + 144) & Temp & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, LoadResString(offset + FileFilter))
+				Answer = MsgBox(LoadResString(offset + 144) & Temp & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, LoadResString(offset + TitleID))
 			Else
 				Answer = 0
 			End If
@@ -375,12 +375,12 @@ Partial Friend Class frmTerminal
 	End Function
 
 	Private Function changeBaud() As Boolean
-		Dim toBan As String
+		Dim oldSettings As String
 		Dim posn As Short
 		Dim newBaud As String
 		On Error Resume Next
-		toBan = AxMSCom.Settings
-		If InStr(toBan, ".") > 0 Then
+		oldSettings = AxMSCom.Settings
+		If InStr(oldSettings, ".") > 0 Then
 			posn = 2
 		Else
 			posn = 0
@@ -388,22 +388,22 @@ Partial Friend Class frmTerminal
 
 		' Drops the ",n,8,1" tail, or two characters more when the stop bits read "1.5":
 		' "9600,n,8,1" gives "9600".
-		newBaud = Strings.Left(toBan, Len(toBan) - 6 - posn)
+		newBaud = Strings.Left(oldSettings, Len(oldSettings) - 6 - posn)
 		If newBaud = "9600" Then
 			newBaud = "19200"
 			' The speed goes up in two steps, and if 19200 fails, 38400 is not tried. Any speed
 			' other than 9600 is left as is and counts as success.
-			changeBaud = set_mbBaud(newBaud, toBan, posn)
+			changeBaud = set_mbBaud(newBaud, oldSettings, posn)
 			If Not changeBaud Then Exit Function
 			newBaud = "38400"
-			changeBaud = set_mbBaud(newBaud, toBan, posn)
+			changeBaud = set_mbBaud(newBaud, oldSettings, posn)
 		Else
 			changeBaud = True
 		End If
 	End Function
 
 	Private Function changeBaudBack() As Boolean
-		Dim toBan As String
+		Dim oldSettings As String
 		Dim posn As Short
 		Dim newBaud As String
 		On Error Resume Next
@@ -412,17 +412,17 @@ Partial Friend Class frmTerminal
 			changeBaudBack = True
 			Exit Function
 		End If
-		toBan = AxMSCom.Settings
-		If InStr(toBan, ".") > 0 Then
+		oldSettings = AxMSCom.Settings
+		If InStr(oldSettings, ".") > 0 Then
 			posn = 2
 		Else
 			posn = 0
 		End If
 
-		newBaud = Strings.Left(toBan, Len(toBan) - 6 - posn)
+		newBaud = Strings.Left(oldSettings, Len(oldSettings) - 6 - posn)
 		If newBaud <> "9600" Then
 			newBaud = "9600"
-			changeBaudBack = set_mbBaud(newBaud, toBan, posn)
+			changeBaudBack = set_mbBaud(newBaud, oldSettings, posn)
 		Else
 			changeBaudBack = True
 		End If

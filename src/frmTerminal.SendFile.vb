@@ -17,7 +17,7 @@ Partial Friend Class frmTerminal
         Dim slashPos As Integer
 
         Dim loopsend As Integer
-        Dim FontD As String
+        Dim tmpText As String
 
         Dim SFX As Boolean
 
@@ -75,11 +75,11 @@ Partial Friend Class frmTerminal
                 ElseIf (Mid(VersionOld, 2, 1) < "3" And HVersion = "F") Or (Mid(VersionOld, 2, 1) >= "3" And HVersion = "L") Then
                     lineSpace.DefInstance.ShowDialog()
                 Else
-                    FontD = HVersion
+                    tmpText = HVersion
                     HUpdate.ShowDialog()
                     HUpdate = Nothing
                     If Not NoChange Then
-                        If FontD <> NVersion Then
+                        If tmpText <> NVersion Then
                             HModel.ShowDialog()
                             HModel = Nothing
                             If (Not NoChange) And ModelUpdate Then
@@ -162,8 +162,8 @@ begin_send:
             ' Scan back to the last "\" to split the path, for example "C:\DOCS\A.TXT" (13 chars,
             ' "\" at 8) gives SendFileName "A.TXT" (13 - 8 = 5 chars) and FileDir "C:\DOCS".
             Do While slashPos > 0
-                FontD = Mid(SendFileName, slashPos, 1)
-                If FontD = "\" Then
+                tmpText = Mid(SendFileName, slashPos, 1)
+                If tmpText = "\" Then
                     SentByte = SentByte - slashPos
                     Exit Do
                 End If
@@ -753,39 +753,39 @@ AbortSend:
             If flash_wait = 4 Then
                 MsgBox(LoadResString(offset + 301), MsgBoxStyle.Exclamation, LoadResString(offset + 285))
             Else
-                FontD = LoadResString(offset + 302) & vbCrLf
-                FontD = FontD & LoadResString(offset + 293) & vbCrLf
-                FontD = FontD & LoadResString(offset + 303)
+                tmpText = LoadResString(offset + 302) & vbCrLf
+                tmpText = tmpText & LoadResString(offset + 293) & vbCrLf
+                tmpText = tmpText & LoadResString(offset + 303)
                 If TestVer > 0 Then
                     Select Case flash_wait
                         Case 3, 11
-                            FontD = FontD & LoadResString(offset + 304)
+                            tmpText = tmpText & LoadResString(offset + 304)
                         Case 7
-                            FontD = FontD & LoadResString(offset + 305)
+                            tmpText = tmpText & LoadResString(offset + 305)
                         Case 8
-                            FontD = FontD & LoadResString(offset + 306)
+                            tmpText = tmpText & LoadResString(offset + 306)
                         Case 9
-                            FontD = FontD & LoadResString(offset + 307)
+                            tmpText = tmpText & LoadResString(offset + 307)
                         Case 12
-                            FontD = FontD & LoadResString(offset + 308)
+                            tmpText = tmpText & LoadResString(offset + 308)
                         Case 13
-                            FontD = FontD & LoadResString(offset + 309)
+                            tmpText = tmpText & LoadResString(offset + 309)
                         Case Else
-                            FontD = FontD & LoadResString(offset + 310)
+                            tmpText = tmpText & LoadResString(offset + 310)
                     End Select
                 Else
                     Select Case flash_wait
                         Case 5
-                            FontD = FontD & LoadResString(offset + 307)
+                            tmpText = tmpText & LoadResString(offset + 307)
                         Case 6
-                            FontD = FontD & LoadResString(offset + 311)
+                            tmpText = tmpText & LoadResString(offset + 311)
                         Case 7
-                            FontD = FontD & LoadResString(offset + 312)
+                            tmpText = tmpText & LoadResString(offset + 312)
                         Case Else
-                            FontD = FontD & LoadResString(offset + 310)
+                            tmpText = tmpText & LoadResString(offset + 310)
                     End Select
                 End If
-                MsgBox(FontD, MsgBoxStyle.Exclamation, LoadResString(offset + 285))
+                MsgBox(tmpText, MsgBoxStyle.Exclamation, LoadResString(offset + 285))
             End If
             ' foff is sent only for states below 4 or the SFX data state 10; other states are only
             ' reset.
