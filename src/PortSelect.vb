@@ -189,10 +189,10 @@ Friend Class PortSelect
         ' Records the port shown when the dialog opens, for restoring on cancel; with no port
         ' listed the current one stays.
         If Combo1.Items.Count = 0 Then Index = frmTerminal.DefInstance.AxMSCom.CommPort Else Index = CInt(Mid(Combo1.Text, 4, 3))
-        oldCommPort = CShort(Index)
+        oldCommPort = Index
         oldName = frmTerminal.DefInstance.AxMSCom.AccessibleName
         oldPort = MBPort
-        frmTerminal.DefInstance.AxMSCom.CommPort = CShort(Index)
+        frmTerminal.DefInstance.AxMSCom.CommPort = Index
         DirRet = 0
 	End Sub
 	

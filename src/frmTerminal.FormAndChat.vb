@@ -37,7 +37,7 @@ Partial Friend Class frmTerminal
         DefInstance.SetBounds(CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width) - VB6.PixelsToTwipsX(Me.Width)) * 0.5)), CInt(VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) - VB6.PixelsToTwipsY(Me.Height)) * 0.5)), 0, 0, BoundsSpecified.X Or BoundsSpecified.Y)
         ' The terminal fills the space between the toolbar and the status bar.
         txtTerm.SetBounds(0, tbrToolbar.Height, DefInstance.ClientRectangle.Width, CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(DefInstance.ClientRectangle.Height) - VB6.PixelsToTwipsY(sbrStatus.Height) - VB6.PixelsToTwipsY(tbrToolbar.Height))))
-        ret = SendMessage(CInt(txtTerm.Handle.ToInt32), &HB2, 0, rc)
+        ret = SendMessage(txtTerm.Handle.ToInt32, &HB2, 0, rc)
 
         ' Both indicators start as not connected.
         imgNotConnected(0).BringToFront()
@@ -116,7 +116,7 @@ Partial Friend Class frmTerminal
         Err.Clear()
         s = GetSetting(Assembly.GetExecutingAssembly.GetName().Name, "Properties", "Settings", "")
         If s <> "" Then
-            AxMSCom.Settings = CStr(s)
+            AxMSCom.Settings = s
             ' Under Resume Next a bad saved settings string only sets Err. Exit Sub then skips the
             ' rest of Load, including the Echo setting and Timer2.
             If Err.Number Then
@@ -159,9 +159,9 @@ Partial Friend Class frmTerminal
             st = GetKeyState(VK_NUMLOCK)
             'UPGRADE_WARNING: Bitwise operator usage has changed. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="619DD9FE-0AD1-47D5-A515-A11D4DC24EA2"'
             If st And 1 Then
-                If KeyCode >= 96 And KeyCode <= 105 Then
+                If KeyCode >= Keys.NumPad0 And KeyCode <= Keys.NumPad9 Then
                     'If Num Lock was on, enable alt codes from a numeric keypad
-                    j = (AltCode * 10) + KeyCode - 96
+                    j = (AltCode * 10) + KeyCode - Keys.NumPad0
                     If j >= 256 Then j = j - 256
                     AltCode = j
                 End If
@@ -169,18 +169,17 @@ Partial Friend Class frmTerminal
                 en = True
                 Select Case KeyCode
                     ' With Num Lock off the keypad reports navigation keys, so they are mapped
-                    ' back to their digit positions: Insert 0, End 1, Down 2, PageDown 3, Left 4,
-                    ' Clear 5, Right 6, Home 7, Up 8, PageUp 9.
-                    Case 45 : kc = 0
-                    Case 35 : kc = 1
-                    Case 40 : kc = 2
-                    Case 34 : kc = 3
-                    Case 37 : kc = 4
-                    Case 12 : kc = 5
-                    Case 39 : kc = 6
-                    Case 36 : kc = 7
-                    Case 38 : kc = 8
-                    Case 33 : kc = 9
+                    ' back to their digit positions.
+                    Case Keys.Insert : kc = 0
+                    Case Keys.End : kc = 1
+                    Case Keys.Down : kc = 2
+                    Case Keys.PageDown : kc = 3
+                    Case Keys.Left : kc = 4
+                    Case Keys.Clear : kc = 5
+                    Case Keys.Right : kc = 6
+                    Case Keys.Home : kc = 7
+                    Case Keys.Up : kc = 8
+                    Case Keys.PageUp : kc = 9
                     Case Else
                         en = False
                 End Select
@@ -264,7 +263,7 @@ ExitProc:
         If VB6.PixelsToTwipsX(DefInstance.ClientRectangle.Width) > 0 And VB6.PixelsToTwipsY(DefInstance.ClientRectangle.Height) > 0 Then
 
             txtTerm.SetBounds(0, tbrToolbar.Height, DefInstance.ClientRectangle.Width, CInt(VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(DefInstance.ClientRectangle.Height) - VB6.PixelsToTwipsY(sbrStatus.Height) - VB6.PixelsToTwipsY(tbrToolbar.Height))))
-            elen = SendMessage(CInt(txtTerm.Handle.ToInt32), &HB2, 0, rc)
+            elen = SendMessage(txtTerm.Handle.ToInt32, &HB2, 0, rc)
         End If
         ' The indicators are laid out from the right edge leftwards, with a gap of 0.2 of a frame
         ' width. For example, a client width of 600 and a frame width of 50 give Left = 540,

@@ -435,15 +435,15 @@ Partial Friend Class frmTerminal
 	Private Function htoi() As Byte
 		Dim ubyte4 As Byte
 
-		If (ubyte >= CInt(Asc("0"))) And (ubyte <= CInt(Asc("9"))) Then
+		If (ubyte >= Asc("0")) And (ubyte <= Asc("9")) Then
 			ubyte4 = CByte(ubyte And &HFS)
-		ElseIf (ubyte >= CInt(Asc("A"))) And (ubyte <= CInt(Asc("F"))) Then
+		ElseIf (ubyte >= Asc("A")) And (ubyte <= Asc("F")) Then
 			ubyte4 = CByte(ubyte - 55)
 		End If
-		ubyte4 = ubyte4 * 16S
-		If (lbyte >= CInt(Asc("0"))) And (lbyte <= CInt(Asc("9"))) Then
+		ubyte4 = ubyte4 * 16
+		If (lbyte >= Asc("0")) And (lbyte <= Asc("9")) Then
 			ubyte4 = CByte(ubyte4 Or (lbyte And &HFS))
-		ElseIf (lbyte >= CInt(Asc("A"))) And (lbyte <= CInt(Asc("F"))) Then
+		ElseIf (lbyte >= Asc("A")) And (lbyte <= Asc("F")) Then
 			ubyte4 = CByte(ubyte4 + (lbyte - 55))
 		End If
 		htoi = ubyte4
@@ -460,8 +460,8 @@ Partial Friend Class frmTerminal
 		Dim binaddress As Integer
 		Dim seekpos As Long
 		Dim i As Long
-		ubyte = 0S
-		lbyte = 0S
+		ubyte = 0
+		lbyte = 0
 		startadd = 0
 
 		' FLen is the HEX file length only for the progress bar. From the first record on it holds
@@ -489,7 +489,7 @@ Partial Friend Class frmTerminal
 				hexlength = 0
 				reccheck = 0
 				chksum = 0
-			ElseIf hexout = 1S Or datacnt > 0 Then
+			ElseIf hexout = 1 Or datacnt > 0 Then
 				If hexlength = 0 Then
 					ubyte = bval
 					hexlength = hexlength + 1

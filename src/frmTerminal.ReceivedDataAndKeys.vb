@@ -788,8 +788,8 @@ err_handler:
 			End If
 		ElseIf ValidLanguage = 24 And TestVer = 1 And Not Timer2.Enabled Then 
 			If Not AlreadySend Then
-				' 221 is the closing-bracket key, sent as "}".
-				If KeyCode = 221 Then
+				' The closing-bracket key is sent as "}".
+				If KeyCode = System.Windows.Forms.Keys.OemCloseBrackets Then
 					SendChar("}")
 					KorCount = KorCount + 1
 				Else
@@ -797,9 +797,9 @@ err_handler:
 					If (KeyCode <> System.Windows.Forms.Keys.ProcessKey And KeyCode <> System.Windows.Forms.Keys.HangulMode And KeyCode <> System.Windows.Forms.Keys.ShiftKey) Then
 						' Unshifted letters are sent lowercase: Keys.A (65) plus 32 gives "a"
 						' (97).
-						If KeyCode >= 65 And KeyCode <= 90 And Not e.Shift Then
+						If KeyCode >= System.Windows.Forms.Keys.A And KeyCode <= System.Windows.Forms.Keys.Z And Not e.Shift Then
 							SendChar(Chr(KeyCode + 32))
-						ElseIf KeyCode = 190 Then 
+						ElseIf KeyCode = System.Windows.Forms.Keys.OemPeriod Then 
 							SendChar(".")
 						Else
 							SendChar(Chr(KeyCode))
