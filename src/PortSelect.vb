@@ -73,7 +73,7 @@ Friend Class PortSelect
         Dim IsUSB As Boolean
         Dim Found As Boolean
         Dim i As Integer
-        Dim nulLoc As Integer
+        Dim sepLoc As Integer
         Dim PortName As String
         Dim Index As Integer
 
@@ -105,11 +105,11 @@ Friend Class PortSelect
                     Do
                         ' Repeats until no backslash is left, e.g. "\Device\Serial0" becomes
                         ' "Serial0".
-                        nulLoc = InStr(PortName, "\")
-                        If nulLoc Then
-                            PortName = Mid(PortName, nulLoc + 1)
+                        sepLoc = InStr(PortName, "\")
+                        If sepLoc Then
+                            PortName = Mid(PortName, sepLoc + 1)
                         End If
-                    Loop While nulLoc
+                    Loop While sepLoc
                     'remove device id
                     If LCase(Microsoft.VisualBasic.Left(PortName, 6)) = "serial" Then
                         PortName = ""
@@ -141,8 +141,8 @@ Friend Class PortSelect
                             If (Microsoft.VisualBasic.Right(Combo1.Text, 17) = "Mountbatten (USB)") Then
                                 frmTerminal.DefInstance.AxMSCom.AccessibleName = "usb"
                             Else
-                                nulLoc = InStr(Combo1.Text, " ")
-                                frmTerminal.DefInstance.AxMSCom.AccessibleName = Microsoft.VisualBasic.Left(Combo1.Text, nulLoc - 1)
+                                sepLoc = InStr(Combo1.Text, " ")
+                                frmTerminal.DefInstance.AxMSCom.AccessibleName = Microsoft.VisualBasic.Left(Combo1.Text, sepLoc - 1)
                                 If MBNewVersion Then
                                     MBPort = "s1"
                                 Else
@@ -161,8 +161,8 @@ Friend Class PortSelect
                     If (Microsoft.VisualBasic.Right(Combo1.Text, 17) = "Mountbatten (USB)") Then
                         frmTerminal.DefInstance.AxMSCom.AccessibleName = "usb"
                     Else
-                        nulLoc = InStr(Combo1.Text, " ")
-                        frmTerminal.DefInstance.AxMSCom.AccessibleName = Microsoft.VisualBasic.Left(Combo1.Text, nulLoc - 1)
+                        sepLoc = InStr(Combo1.Text, " ")
+                        frmTerminal.DefInstance.AxMSCom.AccessibleName = Microsoft.VisualBasic.Left(Combo1.Text, sepLoc - 1)
                         If MBNewVersion Then
                             MBPort = "s1"
                         Else

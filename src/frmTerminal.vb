@@ -76,7 +76,7 @@ Partial Friend Class frmTerminal
     Dim hLogFile As Short
     Dim StartTime As Date 'Time online
     'Flash Option and variables
-    Dim ubyte, lbyte, chkor As Byte ' To store upper, lower bytes of checksum
+    Dim ubyte, lbyte, chkor As Byte ' The high and low hex digits htoi decodes, and the image checksum
     Dim flash_wait As Byte ' For tracking flash recovery program
     Dim flash_cmd As String
     Dim startadd As Long
