@@ -296,9 +296,9 @@ Partial Friend Class frmTerminal
 		OpenLog.InitDir = FileDir
 70:		OpenLog.FileName = ""
 		OpenLog.ShowOpen()
-		' ret is 2 after a cancelled dialog, and ScreenSaved stays unchanged.
+		' ret is Cancel after a cancelled dialog, and ScreenSaved stays unchanged.
 		If Err.Number = 32755 Then
-			ret = 2
+			ret = MsgBoxResult.Cancel
 			Exit Sub
 		End If
 		Temp = OpenLog.FileName
@@ -326,7 +326,7 @@ Partial Friend Class frmTerminal
 		' nor cleared.
 		If Err.Number Then
 			MsgBox(ErrorToString(), MsgBoxStyle.Exclamation)
-			ret = 2
+			ret = MsgBoxResult.Cancel
 			Exit Sub
 		End If
 
